@@ -694,8 +694,8 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
 
         Dim URL As String = ""
 
-        URL = Me.requestFormID & ".aspx?Action=" & ActionForm.LoadOldDocument & Me.pms_url
-        Response.Redirect(URL & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID"))
+        URL = HttpUtility.UrlEncode(Me.requestFormID) & ".aspx?Action=" & ActionForm.LoadOldDocument & Me.pms_url
+        Response.Redirect(URL & "&DocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&DocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")))
 
     End Sub
 

@@ -1,7 +1,7 @@
 ' The page's jobs, run against the page that start.sh serves, on the rows of data.sql.
 Public Class SearchPageTests
 
-    Shared ReadOnly PageUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("PORT"), "8080") & "/SearchDocumentForPrintBarcode.aspx?StaffID=1&requestFormID=RequestOrder&DocumentID=5&DocumentShopID=1&"
+    Shared ReadOnly PageUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("PORT"), "8080") & "/SearchDocumentForPrintBarcode.aspx?StaffID=1&DocumentID=5&DocumentShopID=1&"
     Shared ReadOnly Client As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False})
     Shared ReadOnly LastYear As Integer = Today.Year - 1
 
@@ -100,10 +100,13 @@ Public Class SearchPageTests
 
     <Fact>
     Public Sub Back_RedirectsToTheRequestingForm()
-        Dim response As HttpResponseMessage = PostBack("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=12", New Dictionary(Of String, String) From {{"__EVENTTARGET", "btnBack"}})
+        Dim response As HttpResponseMessage = PostBack("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=12&requestFormID=RequestOrder", New Dictionary(Of String, String) From {{"__EVENTTARGET", "btnBack"}})
 
         Assert.Equal(Net.HttpStatusCode.Found, response.StatusCode)
         Assert.Equal("/RequestOrder.aspx?Action=1&LangID=2&StaffID=1&StaffRoleID=1&ROPOAction=0&InvenID=1&DocumentID=5&DocumentShopID=1", response.Headers.Location.OriginalString)
+        ' a form named by a full address stays a form of this site
+        response = PostBack("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=12&requestFormID=http://example.com/RequestOrder", New Dictionary(Of String, String) From {{"__EVENTTARGET", "btnBack"}})
+        Assert.StartsWith("/http%3a%2f%2fexample.com%2fRequestOrder.aspx?Action=1&", response.Headers.Location.OriginalString)
     End Sub
 
     <Fact>
