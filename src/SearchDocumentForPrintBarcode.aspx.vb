@@ -267,7 +267,7 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         Dim iRowStyle As Integer = 0
         Dim mySB As New System.Text.StringBuilder
 
-        mySB.Append("<table class=""adminlist"" cellspacing""1"">")
+        mySB.Append("<table class=""adminlist"" cellspacing=""1"">")
         mySB.Append("<thead>")
         mySB.Append("<tr style=""height:30px;"">")
         mySB.Append("<th style=""width:2%;"">#</th>")
@@ -276,7 +276,7 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         mySB.Append("<th nowrap=""nowrap"" style=""width:20%;"">หมายเลข LOT</th>")
         mySB.Append("<th nowrap=""nowrap"">" & lh6 & "</th>")
         mySB.Append("</tr>")
-        mySB.Append("<thead>")
+        mySB.Append("</thead>")
         mySB.Append("<tbody>")
 
         If objData.Count > 0 Then
@@ -328,7 +328,7 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
 
                 mySB.Append("<td><a href=""#"" onclick=""" & HttpUtility.HtmlAttributeEncode(strOnClick) & """>" & HttpUtility.HtmlEncode(CStr(objData(i).DocumentNumber)) & "</a></td>")
                 mySB.Append("<td>" & Format(objData(i).DocumentDate, "dd/MM/yyyy") & "</td>")
-                mySB.Append("<td></td>")
+                mySB.Append("<td>" & HttpUtility.HtmlEncode(str_Lot_Number) & "</td>")
                 mySB.Append("<td>" & HttpUtility.HtmlEncode(CStr(objData(i).DocumentNote)) & "</td>")
 
 

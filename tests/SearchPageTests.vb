@@ -60,7 +60,7 @@ Public Class SearchPageTests
         Assert.Equal("1", Selected(html, "ddlInv"))
         ' PF-103 is of inventory 2, PF-104 has status 1, PF-105 is dated last month
         Assert.Equal({"PF-101", "PF-102"}, Listed(html))
-        Assert.Contains("<td>" & New Date(Today.Year, Today.Month, 1).ToString("dd/MM/yyyy") & "</td><td></td><td>first of month</td>", html)
+        Assert.Contains("<td>" & New Date(Today.Year, Today.Month, 1).ToString("dd/MM/yyyy") & "</td><td>LOT-A</td><td>first of month</td>", html)
     End Sub
 
     <Fact>
@@ -69,7 +69,7 @@ Public Class SearchPageTests
 
         ' PF-106 of that day is a prefinish document; RO-302's purchase order is not completed
         Assert.Equal({"RO-301"}, Listed(html))
-        Assert.Contains("<td>10/03/" & LastYear & "</td><td></td><td>received</td>", html)
+        Assert.Contains("<td>10/03/" & LastYear & "</td><td>LOT-R</td><td>received</td>", html)
     End Sub
 
     <Fact>
