@@ -20,12 +20,12 @@ Public Class SearchPageTests
         Return Client.PostAsync(PageUrl & query, New FormUrlEncodedContent(fields)).Result
     End Function
 
-    ' Posts the search form for a document type, an inventory and the days from and to.
-    Private Shared Function Search(ByVal query As String, ByVal documentType As Integer, ByVal inventoryID As Integer, ByVal fromDay As Date, ByVal toDay As Date, Optional ByVal page As Integer = 0) As String
+    ' Posts the search form for a document type, an inventory and the days from and to of a month.
+    Private Shared Function Search(ByVal query As String, ByVal documentType As Integer, ByVal inventoryID As Integer, ByVal month As Date, ByVal fromDay As Integer, ByVal toDay As Integer, Optional ByVal page As Integer = 0) As String
         Dim fields As New Dictionary(Of String, String) From {
             {"ddlDocumentType", documentType}, {"ddlInv", inventoryID}, {"ddlDocumentStatus", "2"},
-            {"RdoDocs_DdlDay", fromDay.Day}, {"RdoDocs_DdlMonth", fromDay.Month}, {"RdoDocs_DdlYear", fromDay.Year},
-            {"RdoDoce_DdlDay", toDay.Day}, {"RdoDoce_DdlMonth", toDay.Month}, {"RdoDoce_DdlYear", toDay.Year}}
+            {"RdoDocs_DdlDay", fromDay}, {"RdoDocs_DdlMonth", month.Month}, {"RdoDocs_DdlYear", month.Year},
+            {"RdoDoce_DdlDay", toDay}, {"RdoDoce_DdlMonth", month.Month}, {"RdoDoce_DdlYear", month.Year}}
         If page = 0 Then fields("__EVENTTARGET") = "btnSearchDocument" Else fields("ddlDisplay") = page
         Dim response As HttpResponseMessage = PostBack(query, fields)
         Assert.Equal(Net.HttpStatusCode.OK, response.StatusCode)
@@ -65,7 +65,7 @@ Public Class SearchPageTests
 
     <Fact>
     Public Sub Search_ListsDocumentsReceivedFromACompletedPurchaseOrderInTheDates()
-        Dim html As String = Search("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=2", 2, 1, New Date(LastYear, 3, 1), New Date(LastYear, 3, 31))
+        Dim html As String = Search("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=2", 2, 1, New Date(LastYear, 3, 1), 1, 31)
 
         ' PF-106 of that day is a prefinish document; RO-302's purchase order is not completed
         Assert.Equal({"RO-301"}, Listed(html))
@@ -74,7 +74,8 @@ Public Class SearchPageTests
 
     <Fact>
     Public Sub Search_WithNoDocumentsInTheDates_ShowsAnEmptyTable()
-        Dim html As String = Search("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=12", 12, 1, New Date(LastYear, 2, 1), New Date(LastYear, 2, 28))
+        ' the 31st of February is taken as its last day
+        Dim html As String = Search("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=12", 12, 1, New Date(LastYear, 2, 1), 1, 31)
 
         Assert.Empty(Listed(html))
         Assert.Contains("<tbody></tbody>", html)
@@ -82,7 +83,7 @@ Public Class SearchPageTests
 
     <Fact>
     Public Sub Paging_ShowsTheChosenPageOf2000Rows()
-        Dim html As String = Search("LangID=2&StaffRoleID=1&InvenID=3&documentTypeID=12", 12, 3, New Date(LastYear, 1, 1), New Date(LastYear, 1, 31), 2)
+        Dim html As String = Search("LangID=2&StaffRoleID=1&InvenID=3&documentTypeID=12", 12, 3, New Date(LastYear, 1, 1), 1, 31, 2)
 
         Assert.Equal({"BAR-2001"}, Listed(html))
         Assert.Contains("<td style=""text-align:center;"">2001</td>", html)
