@@ -324,7 +324,7 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
 
                 mySB.Append("<td style=""text-align:center;"">" & i + 1 & "</td>")
                 Dim strDocumentLink As String = strLinkDeleteParts & "&DocumentID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentID)) & "&DocumentShopID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentShopID)) & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentStatus)) & "&DocumentNumber=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentNumber)) & "&LotNumber=" & HttpUtility.UrlEncode(str_Lot_Number) & "&PB=1"
-                Dim strOnClick As String = "avascript:window.parent.opener.document.location.href='" & HttpUtility.JavaScriptStringEncode(strDocumentLink) & "';window.close();"
+                Dim strOnClick As String = "javascript:window.parent.opener.document.location.href='" & HttpUtility.JavaScriptStringEncode(strDocumentLink) & "';window.close();"
 
                 mySB.Append("<td><a href=""#"" onclick=""" & HttpUtility.HtmlAttributeEncode(strOnClick) & """>" & HttpUtility.HtmlEncode(CStr(objData(i).DocumentNumber)) & "</a></td>")
                 mySB.Append("<td>" & Format(objData(i).DocumentDate, "dd/MM/yyyy") & "</td>")

@@ -95,7 +95,7 @@ Public Class SearchPageTests
         Dim html As String = GetPage("LangID=2&StaffRoleID=1&InvenID=1&documentTypeID=12")
 
         Dim onclick As String = Net.WebUtility.HtmlDecode(Regex.Match(html, "onclick=""([^""]*)"">PF-101</a>").Groups(1).Value)
-        Assert.Equal("avascript:window.parent.opener.document.location.href='PrintBarcode.aspx?Action=2&LangID=2&StaffID=1&StaffRoleID=1&ROPOAction=0&InvenID=1" &
+        Assert.Equal("javascript:window.parent.opener.document.location.href='PrintBarcode.aspx?Action=2&LangID=2&StaffID=1&StaffRoleID=1&ROPOAction=0&InvenID=1" &
                      "&DocumentID=101&DocumentShopID=1&OldDocumentID=5&OldDocumentShopID=1&DocumentStatus=2&DocumentNumber=PF-101&LotNumber=LOT-A&PB=1';window.close();", onclick)
     End Sub
 
