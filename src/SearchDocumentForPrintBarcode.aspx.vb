@@ -222,7 +222,7 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         Dim mycomment As String = ""
         Dim total As String = ""
 
-        Dim strLinkDeleteParts As String
+        Dim strLinkPrintBarcode As String
 
         Dim i As Integer
         Dim Total_All_Amount As Integer = 0
@@ -257,10 +257,10 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         Dim startRowDES As Integer = 0
         Dim endRowDES As Integer = 0
 
-        Dim dtVendor As DataTable
-        Dim strsqlVendor As String
+        Dim dtDocument As DataTable
+        Dim strsqlDocument As String
 
-        strLinkDeleteParts = "PrintBarcode.aspx?Action=" & ActionForm.LoadNewDocument & pms_url
+        strLinkPrintBarcode = "PrintBarcode.aspx?Action=" & ActionForm.LoadNewDocument & pms_url
 
         Dim s_vendorID As String = ""
 
@@ -309,21 +309,21 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
 
                 Dim str_Lot_Number As String
 
-                dtVendor = New DataTable
-                strsqlVendor = ""
-                strsqlVendor = "SELECT * FROM document WHERE documentid=" & objData(i).DocumentID & " AND shopid=" & objData(i).DocumentShopID
-                dtVendor = objDB.List(strsqlVendor, objCnn)
+                dtDocument = New DataTable
+                strsqlDocument = ""
+                strsqlDocument = "SELECT * FROM document WHERE documentid=" & objData(i).DocumentID & " AND shopid=" & objData(i).DocumentShopID
+                dtDocument = objDB.List(strsqlDocument, objCnn)
 
                 str_Lot_Number = ""
 
-                If Not IsDBNull(dtVendor.Rows(0)("ExtraText1")) Then
-                    str_Lot_Number = dtVendor.Rows(0)("ExtraText1")
+                If Not IsDBNull(dtDocument.Rows(0)("ExtraText1")) Then
+                    str_Lot_Number = dtDocument.Rows(0)("ExtraText1")
                 Else
                     str_Lot_Number = ""
                 End If
 
                 mySB.Append("<td style=""text-align:center;"">" & i + 1 & "</td>")
-                Dim strDocumentLink As String = strLinkDeleteParts & "&DocumentID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentID)) & "&DocumentShopID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentShopID)) & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentStatus)) & "&DocumentNumber=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentNumber)) & "&LotNumber=" & HttpUtility.UrlEncode(str_Lot_Number) & "&PB=1"
+                Dim strDocumentLink As String = strLinkPrintBarcode & "&DocumentID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentID)) & "&DocumentShopID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentShopID)) & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentStatus)) & "&DocumentNumber=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentNumber)) & "&LotNumber=" & HttpUtility.UrlEncode(str_Lot_Number) & "&PB=1"
                 Dim strOnClick As String = "javascript:window.parent.opener.document.location.href='" & HttpUtility.JavaScriptStringEncode(strDocumentLink) & "';window.close();"
 
                 mySB.Append("<td><a href=""#"" onclick=""" & HttpUtility.HtmlAttributeEncode(strOnClick) & """>" & HttpUtility.HtmlEncode(CStr(objData(i).DocumentNumber)) & "</a></td>")
