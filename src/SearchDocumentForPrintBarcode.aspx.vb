@@ -141,7 +141,6 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
             Me.ShopInfo()
             Me.ShowDocumentStatus(ActionSearchForm.SearchDocumentNormal)
 
-            Dim sDateFrom(2) As String
             Dim DateFrom, DateTo As Date
 
             DateFrom = New Date(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
@@ -154,7 +153,6 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         If Request.Form("ddlDisplay") IsNot Nothing Then
             If IsNumeric(Request.Form("ddlDisplay")) = True Then
 
-                Dim sDateFrom(2) As String
                 Dim DateFrom, DateTo As Date
 
                 DateFrom = New Date(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), Math.Min(CInt(RdoDocs_DdlDay.SelectedValue), Date.DaysInMonth(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue))))
@@ -219,26 +217,11 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
 
     Sub ShowReport(ByVal objData As List(Of POSInventoryPOROModule.SearchDocumentResult_Data))
 
-        Dim mycomment As String = ""
-        Dim total As String = ""
-
         Dim strLinkPrintBarcode As String
 
         Dim i As Integer
-        Dim Total_All_Amount As Integer = 0
-        Dim Deposit_Total_Amount As Integer = 0
-        Dim Vat_Total_Amount As Integer = 0
-        Dim Product_Total_Amount As Integer = 0
-        Dim Before_Tax_Document_Amount As Integer = 0
-
-        Dim Down_Total_Amount As Integer = 0
-        Dim Remain_Pay_Total_Amount As Integer = 0
-        Dim Grand_Total_Amount As Integer = 0
-        Dim Before_Vat_Amount As Integer = 0
 
         Dim displayPageNo As Integer
-
-        Dim i_Document_Count As Integer = 0
 
         If Request.Form("ddlDisplay") Is Nothing Then
             displayPageNo = 1
@@ -261,8 +244,6 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         Dim strsqlDocument As String
 
         strLinkPrintBarcode = "PrintBarcode.aspx?Action=" & ActionForm.LoadNewDocument & pms_url
-
-        Dim s_vendorID As String = ""
 
         Dim iRowStyle As Integer = 0
         Dim mySB As New System.Text.StringBuilder
@@ -309,8 +290,6 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
 
                 Dim str_Lot_Number As String
 
-                dtDocument = New DataTable
-                strsqlDocument = ""
                 strsqlDocument = "SELECT * FROM document WHERE documentid=" & objData(i).DocumentID & " AND shopid=" & objData(i).DocumentShopID
                 dtDocument = objDB.List(strsqlDocument, objCnn)
 
@@ -671,7 +650,6 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
 
     Protected Sub btnSearchDocument_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearchDocument.ServerClick
 
-        Dim sDateFrom(2) As String
         Dim DateFrom, DateTo As Date
 
         If RdoDocs_DdlYear.SelectedValue > -1 And RdoDocs_DdlMonth.SelectedValue > -1 And RdoDocs_DdlDay.SelectedValue > -1 And RdoDoce_DdlYear.SelectedValue > -1 And RdoDoce_DdlMonth.SelectedValue > -1 And RdoDoce_DdlDay.SelectedValue > -1 Then
