@@ -263,7 +263,7 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         If objData.Count > 0 Then
 
             searchPageNo = objData.Count
-            display = Convert.ToDouble(String.Format("{0:N}", Math.Ceiling(searchPageNo / perPage)))
+            display = Math.Ceiling(searchPageNo / perPage)
 
             If displayPageNo > display Then
                 displayPageNo = display
@@ -302,13 +302,13 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
                 End If
 
                 mySB.Append("<td style=""text-align:center;"">" & i + 1 & "</td>")
-                Dim strDocumentLink As String = strLinkPrintBarcode & "&DocumentID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentID)) & "&DocumentShopID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentShopID)) & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentStatus)) & "&DocumentNumber=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentNumber)) & "&LotNumber=" & HttpUtility.UrlEncode(str_Lot_Number) & "&PB=1"
+                Dim strDocumentLink As String = strLinkPrintBarcode & "&DocumentID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentID)) & "&DocumentShopID=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentShopID)) & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & HttpUtility.UrlEncode(CStr(objData(i).DocumentStatus)) & "&DocumentNumber=" & HttpUtility.UrlEncode(objData(i).DocumentNumber) & "&LotNumber=" & HttpUtility.UrlEncode(str_Lot_Number) & "&PB=1"
                 Dim strOnClick As String = "javascript:window.parent.opener.document.location.href='" & HttpUtility.JavaScriptStringEncode(strDocumentLink) & "';window.close();"
 
-                mySB.Append("<td><a href=""#"" onclick=""" & HttpUtility.HtmlAttributeEncode(strOnClick) & """>" & HttpUtility.HtmlEncode(CStr(objData(i).DocumentNumber)) & "</a></td>")
+                mySB.Append("<td><a href=""#"" onclick=""" & HttpUtility.HtmlAttributeEncode(strOnClick) & """>" & HttpUtility.HtmlEncode(objData(i).DocumentNumber) & "</a></td>")
                 mySB.Append("<td>" & Format(objData(i).DocumentDate, "dd/MM/yyyy") & "</td>")
                 mySB.Append("<td>" & HttpUtility.HtmlEncode(str_Lot_Number) & "</td>")
-                mySB.Append("<td>" & HttpUtility.HtmlEncode(CStr(objData(i).DocumentNote)) & "</td>")
+                mySB.Append("<td>" & HttpUtility.HtmlEncode(objData(i).DocumentNote) & "</td>")
 
 
                 mySB.Append("</tr>")
@@ -493,7 +493,7 @@ Partial Class Inventory_SearchDocumentForPrintBarcode
         If objData.Count > 0 Then
             For Index As Integer = 0 To objData.Count - 1
 
-                If objData(Index).Value = 2 Then
+                If objData(Index).Value = ClsWebInventory.Documents.DocumentStatus.Approved Then
                     objListItem = New ListItem
 
                     objListItem.Text = objData(Index).Text
